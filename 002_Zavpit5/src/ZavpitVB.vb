@@ -192,7 +192,7 @@ Public Class ZavpitVB
                         intExtra = CInt(strText)
                     End If
 
-                    Catalog.AddProduct(strProduct, strEdIzm, strNorma, dblExtra, intExtra)
+                    Catalog.AddProduct(strProduct, strNorma, strEdIzm, dblExtra, intExtra)
                     ' Each product record ends with one extra line, skipped here.
                     v = LineInput(intFile)
                 Next

@@ -355,6 +355,10 @@ ErrorCopyRight:
         MsgBox("Невозможно вставить символ CopyRight! Error in ClassWord::InsertCopyRight ", MsgBoxStyle.OkOnly, "Ошибка!")
         Resume Next
     End Sub
+    Sub InsertNumPage()
+        'Вставка номера страницы
+        objDocument.ActiveWindow.Selection.Fields.Add(objDocument.ActiveWindow.Selection.Range, Microsoft.Office.Interop.Word.WdFieldType.wdFieldPage)
+    End Sub
     ''' <summary>
     ''' The selection is extended nCount characters right from the cursor, and every cell it then
     ''' covers is merged into one.
