@@ -16,6 +16,7 @@ namespace Zavpit
         internal readonly DataSetZavpit data;
         internal readonly DataSetZavpitReports report = new DataSetZavpitReports();
         bool filling;
+        Node menu;
 
         public Property(DataSetZavpit data) : base(null, "Property", "", "Раскладка")
         {
@@ -59,9 +60,13 @@ namespace Zavpit
             filling = true;
             try
             {
-                var menu = new Node(this, "Menu", "Меню", "Меню");
+                // The nodes under the root stay, so that a window showing one of them follows too.
+                if (menu == null)
+                {
+                    menu = new Node(this, "Menu", "Меню", "Меню");
+                    Children = new List<Node> { new Catalog(this), menu, new Days(this), new Gangs(this), new List(this) };
+                }
                 menu.Children = data.tblMeals.Select(r => (Node)new Meal(menu, "M" + r.Id, r.Id)).ToList();
-                Children = new List<Node> { new Catalog(this), menu, new Days(this), new Gangs(this), new List(this) };
                 foreach (Node child in Children) child.Fill();
             }
             finally { filling = false; }

@@ -269,7 +269,7 @@ namespace Zavpit
                 // Errors are ignored.
                 DataGridViewSelectedRowCollection rows = grid.SelectedRows;
                 foreach (DataGridViewRow r in rows)
-                    grid.Rows.Remove(r);
+                    ((System.Data.DataRowView)r.DataBoundItem).Delete();
             }
             catch (Exception) { }
         }

@@ -470,6 +470,9 @@ namespace Zavpit
                     }
                     tblRationBindingSource.MoveNext();
                 }
+                // Mono's grid raises no RowsAdded for bound rows: the shown rows get their amounts
+                // here too.
+                dataGridViewProducts_RowsAdded(dataGridViewProducts, new DataGridViewRowsAddedEventArgs(0, dataGridViewProducts.Rows.Count));
             }
             // The group box caption shows the gang this meal belongs to; this runs even when Data
             // is null, so Root must be set before a refresh.

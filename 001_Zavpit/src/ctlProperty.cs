@@ -43,7 +43,8 @@ namespace Zavpit
 
         private void PrintError(Node sender, System.Exception ex)
         {
-
+            splitContainer1.Panel2Collapsed = false;
+            errorPanelProperty.PrintError(ex);
         }
     }
 }

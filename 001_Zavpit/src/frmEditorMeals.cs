@@ -319,7 +319,8 @@ namespace Zavpit
                 dataGridViewMeals_UserDeletingRow(dataGridViewMeals, tt);
                 if (!tt.Cancel)
                 {
-                    dataGridViewMeals.Rows.Remove(rx);
+                    // The row is deleted from the data it shows (Mono's grid would drop only its own row).
+                    ((DataRowView)rx.DataBoundItem).Delete();
                 }
             }
         }
