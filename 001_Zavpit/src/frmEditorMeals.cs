@@ -25,11 +25,14 @@ namespace Zavpit
 			}
 			set
 			{
-				BindingSource.DataSource = value;
+				// The member goes in before the data set: Mono binds a data set alone to its view
+				// manager, and its grid fails on the switch to an empty table.
+				BindingSource.DataSource = null;
 				// The binding name comes from the table's ToString, so it must match the
 				// DataMember names set in the designer; the content grid keeps its designer filter
 				// "MealId = 0" until a meal is selected.
 				BindingSource.DataMember = value.tblMeals.ToString();
+				BindingSource.DataSource = value;
 
 				tblMealContentBindingSource.DataSource = value;
 				tblMealContentBindingSource.DataMember = value.tblMealContent.ToString();

@@ -168,19 +168,20 @@ namespace Zavpit
         void Open(Node node)
         {
             if (node == null) return;
-            Form form;
-            if (node is Day || node is Ration) form = NewDayForm((Day)(node as Day ?? node.Parent));
-            else if (node is Meal || node.Name == "Меню" && node.Parent == root) form = new frmEditorMeals();
-            else form = new frmReport();
+            if (node is Day || node is Ration)
+            {
+                OpenDay((Day)(node as Day ?? node.Parent));
+                return;
+            }
+            frmEditor form = node is Meal || node.Name == "Меню" && node.Parent == root ? new frmEditorMeals() : (frmEditor)new frmReport();
+            form.Root = node;
             form.MdiParent = this;
-            var editor = form as frmEditor;
-            if (editor != null) editor.Root = node;
             form.Show();
         }
 
-        Form NewDayForm(Day day)
+        void OpenDay(Day day)
         {
-            var form = new Form { Text = day.Name, FormBorderStyle = FormBorderStyle.None };
+            var form = new Form { Text = day.Name, FormBorderStyle = FormBorderStyle.None, MdiParent = this };
             var table = new TableLayoutPanel { Dock = DockStyle.Fill, ColumnCount = 3, RowCount = 1 };
             var lists = new List<ctlProductList>();
             foreach (var meal in new[] { "breakfast", "dinner", "supper" })
@@ -194,11 +195,11 @@ namespace Zavpit
                 list.OnChange += changed => lists.ForEach(l => l.RefreshData());
             }
             form.Controls.Add(table);
-            form.MdiParent = this;
-            foreach (ctlProductList list in lists) list.Root = day;
             Global.SetSize(form);
             Global.SetTotalStyle(form);
-            return form;
+            form.Show();
+            // The lists fill their grids once these are shown.
+            foreach (ctlProductList list in lists) list.Root = day;
         }
 
         public void PrintMessage(string message)

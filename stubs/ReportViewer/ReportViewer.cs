@@ -154,6 +154,7 @@ namespace Microsoft.Reporting.WinForms
         public void RefreshReport()
         {
             page.Text = LocalReport.Render();
+            page.Select(0, 0);
         }
     }
 }
