@@ -15,7 +15,7 @@ namespace Zavpit
     /// </summary>
     public class frmZavpit : Form
     {
-        readonly TreeView tree = new TreeView { Dock = DockStyle.Fill, HideSelection = false, ShowNodeToolTips = true, Tag = "NoTexture" };
+        readonly TreeView tree = new TreeView { Dock = DockStyle.Fill, HideSelection = false, ShowNodeToolTips = true };
         readonly ctlProperty property = new ctlProperty { Dock = DockStyle.Bottom, Height = 320 };
         readonly Panel panel = new Panel { Dock = DockStyle.Left, Width = 260, Tag = "texture_second" };
         readonly ToolStripStatusLabel status = new ToolStripStatusLabel { Spring = true, TextAlign = ContentAlignment.MiddleLeft };
@@ -148,8 +148,7 @@ namespace Zavpit
 
         static TreeNode NewTreeNode(Node node)
         {
-            var treeNode = new TreeNode(node.ToString(), node.Children.Select(NewTreeNode).ToArray()) { Name = node.ID, ToolTipText = node.ToolTip };
-            return treeNode;
+            return new TreeNode(node.ToString(), node.Children.Select(NewTreeNode).ToArray()) { Name = node.ID, ToolTipText = node.ToolTip };
         }
 
         static IEnumerable<TreeNode> All(TreeNodeCollection nodes)
