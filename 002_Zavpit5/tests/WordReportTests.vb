@@ -47,7 +47,7 @@ Public Class WordReportTests
         Dim text = IO.File.ReadAllText(output)
         Assert.Empty(errors)
         Assert.Contains("Общий список закупок" & vbLf & "Поход", text)
-        Assert.Contains("Поход с 01.07.2026 по 02.07.2026.".Replace("01.07.2026", New Date(2026, 7, 1).ToShortDateString()).Replace("02.07.2026", New Date(2026, 7, 2).ToShortDateString()), text)
+        Assert.Contains("Поход с " & New Date(2026, 7, 1).ToShortDateString() & " по " & New Date(2026, 7, 2).ToShortDateString() & ".", text)
         Assert.Contains("Количество участников:  4 человек(а).", text)
         Assert.Contains("| Гречка | 0.8 | кг |  |  |".Replace("0.8", (0.8).ToString()), text)
         Assert.Contains("| Чай | 8 | гр |  |  |", text)
