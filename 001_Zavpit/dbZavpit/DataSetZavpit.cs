@@ -63,7 +63,8 @@ namespace dbZavpit
                 AddKey("Id");
                 AddColumn("Product", typeof(string));
                 AddColumn("Norma", typeof(double), 0.0);
-                AddColumn("Unit", typeof(int));
+                // A product typed in without a unit takes the plan's first one.
+                AddColumn("Unit", typeof(int), 1);
                 AddColumn("Weight", typeof(double), 0.0);
             }
         }

@@ -153,7 +153,7 @@ namespace Zavpit
         public static System.Drawing.Color GetColor(DataSetZavpit data, int id)
         {
             byte[] c = GetMealRow(data, id).Color;
-            return System.Drawing.Color.FromArgb(c[0], c[1], c[2]);
+            return c == null ? System.Drawing.Color.Empty : System.Drawing.Color.FromArgb(c[0], c[1], c[2]);
         }
 
         public static string GetName(DataSetZavpit data, int id)

@@ -84,10 +84,12 @@ namespace Zavpit.Tests
         [Fact]
         public void ReportsFillTheirTablesForTheGroup()
         {
+            // A product typed in without a unit takes the plan's first one.
+            root.Data.tblCatalog.Rows.Add(null, "Соль", 5.0);
             using (var form = new frmReport())
             {
                 form.Root = root.GetCatalog();
-                Assert.Equal(new[] { "Гречка 0.1 кг 100", "Чай 2 гр 2" }, Rows(root.Report.tblPrintCatalog, "Product", "Norma", "Unit", "Weight"));
+                Assert.Equal(new[] { "Гречка 0.1 кг 100", "Чай 2 гр 2", "Соль 5 кг 0" }, Rows(root.Report.tblPrintCatalog, "Product", "Norma", "Unit", "Weight"));
                 Assert.Contains("Caption: Поход", Shown(form));
                 Assert.Contains("Гречка\t0.1\tкг\t100", Shown(form));
 
@@ -119,7 +121,7 @@ namespace Zavpit.Tests
         [Fact]
         public void MealsEditorTakesDropsIntoTheSelectedDish()
         {
-            root.Data.tblMeals.Rows.Add(null, "Суп", null, new byte[] { 255, 255, 255 });
+            root.Data.tblMeals.Rows.Add(null, "Суп");
             using (var form = new frmEditorMeals { Root = root.Find("Меню") })
             {
                 form.Show();
@@ -133,6 +135,9 @@ namespace Zavpit.Tests
                 Drop(content, root.Find("Каша"));
                 Assert.Equal(new[] { 2, 1 }, root.Data.tblMealContent.Where(r => r.MealId == soup).Select(r => r.ProductId));
                 Assert.Equal("102 гр", Control<Label>(form, "labelTotalWeight").Text);
+                // A dish without a colour shows its content once clicked.
+                typeof(Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(meals, new object[] { EventArgs.Empty });
+                Assert.Equal(new object[] { 2, 1 }, content.Rows.Cast<DataGridViewRow>().Select(r => r.Cells["productIdDataGridViewTextBoxColumn"].Value));
 
                 root.Data.tblMealContent.Rows.Remove(root.Data.tblMealContent.Last());
                 Drop(content, days[1].GetRation("breakfast"));
