@@ -19,7 +19,7 @@ Public Class ZavpitVB
 
             ' The first line is the format marker that decides how the rest of the file is read.
             ' The file is closed here and ReadRaskladV reopens it from the start.
-            v = LineInput(1)
+            v = LineInput(intFile)
 
             'проверяем версию рассадки
             Select Case v
@@ -75,6 +75,8 @@ Public Class ZavpitVB
         If strFileRasklad <> "" Then
             intFile = FreeFile()
             FileOpen(intFile, strFileRasklad, OpenMode.Input)
+            ' A field that fails to convert still closes the file.
+            Try
 
             ' Skips the format marker that ReadRasklad has already checked.
             v = LineInput(intFile)
@@ -286,7 +288,9 @@ Public Class ZavpitVB
                 v = LineInput(intFile)
             End If
 
-            FileClose(intFile)
+            Finally
+                FileClose(intFile)
+            End Try
         End If
 
     End Sub

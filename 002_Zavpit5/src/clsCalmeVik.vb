@@ -134,8 +134,8 @@ ErrorOpen:
             .Borders(Microsoft.Office.Interop.Word.WdBorderType.wdBorderHorizontal).LineStyle = lineStyle
             .Borders(Microsoft.Office.Interop.Word.WdBorderType.wdBorderVertical).LineStyle = lineStyle
 
-            .Borders(Microsoft.Office.Interop.Word.WdBorderType.wdBorderDiagonalDown).LineStyle = lineStyle
-            .Borders(Microsoft.Office.Interop.Word.WdBorderType.wdBorderDiagonalUp).LineStyle = lineStyle
+            .Borders(Microsoft.Office.Interop.Word.WdBorderType.wdBorderDiagonalDown).LineStyle = Microsoft.Office.Interop.Word.WdLineStyle.wdLineStyleNone
+            .Borders(Microsoft.Office.Interop.Word.WdBorderType.wdBorderDiagonalUp).LineStyle = Microsoft.Office.Interop.Word.WdLineStyle.wdLineStyleNone
         End With
     End Sub
     ''' <summary>
@@ -250,11 +250,11 @@ ErrorStyle:
     End Sub
     Sub NewPage()
         'переход на новую страницу
-        objDocument.ActiveWindow.Selection.InsertBreak(True)
+        objDocument.ActiveWindow.Selection.InsertBreak(Microsoft.Office.Interop.Word.WdBreakType.wdPageBreak)
     End Sub
     ''' <summary>
     ''' SeekView needs a page-based view, so any split pane is closed and normal or outline view is
-    ''' switched to print preview first.
+    ''' switched to print layout first.
     ''' </summary>
     Sub OpenTopTitule()
         'Переход в режим верхнего колонтитула
@@ -263,9 +263,9 @@ ErrorStyle:
         If objDocument.ActiveWindow.View.SplitSpecial <> Microsoft.Office.Interop.Word.WdSpecialPane.wdPaneNone Then
             objDocument.ActiveWindow.Panes(2).Close()
         End If
-        'Если активирован режим обычного вида или структуры, то переключаем в режим предварительного просмотра
+        'Если активирован режим обычного вида или структуры, то переключаем в режим разметки страницы
         If objDocument.ActiveWindow.ActivePane.View.Type = Microsoft.Office.Interop.Word.WdViewType.wdNormalView Or objDocument.ActiveWindow.ActivePane.View.Type = Microsoft.Office.Interop.Word.WdViewType.wdOutlineView Then
-            objDocument.ActiveWindow.ActivePane.View.Type = Microsoft.Office.Interop.Word.WdViewType.wdPrintPreview
+            objDocument.ActiveWindow.ActivePane.View.Type = Microsoft.Office.Interop.Word.WdViewType.wdPrintView
         End If
         'Переходим в верхний колонтитул
         objDocument.ActiveWindow.ActivePane.View.SeekView = Microsoft.Office.Interop.Word.WdSeekView.wdSeekCurrentPageHeader
@@ -380,7 +380,7 @@ ErrorCopyRight:
     Sub MoveLeftCell(Optional ByVal nCountCells As Integer = 1)
         'Перемещение на nCountCells влево
 
-        objDocument.ActiveWindow.Selection.MoveLeft(, nCountCells)
+        objDocument.ActiveWindow.Selection.MoveLeft(Microsoft.Office.Interop.Word.WdUnits.wdCell, nCountCells)
     End Sub
 
     Sub SetCellsColor(ByVal color As Microsoft.Office.Interop.Word.WdColor)

@@ -2,7 +2,7 @@
 ''' A day menu has exactly three meal slots, numbered 1 to 3 and held at array indexes 0 to 2.
 ''' </summary>
 Public Class clsMenuOfDay
-    Private arrMenuOfDay(2) As clsTrapeza
+    Private arrMenuOfDay() As clsTrapeza = {New clsTrapeza, New clsTrapeza, New clsTrapeza}
     Public nameMenuOfDay As String
 
     Public Sub SetTrapeza(ByVal Trapeza As clsTrapeza, ByVal indexTrapeza As Integer) 'установка трапезы меню на index-трапезу
@@ -29,7 +29,7 @@ Public Class clsMenuOfDay
     End Function
     Public Function GetVes() As Integer
         Dim tSumm As Integer = 0
-        ' All three slots must be set first.
+        ' A slot never set is an empty meal.
         tSumm = tSumm + arrMenuOfDay(0).GetVes()
         tSumm = tSumm + arrMenuOfDay(1).GetVes()
         tSumm = tSumm + arrMenuOfDay(2).GetVes()

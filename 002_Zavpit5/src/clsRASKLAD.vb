@@ -38,6 +38,7 @@ Public Class clsRasklad
 
         nMenuOfDay = colRasklad(day)
         If nMenuOfDay > 0 Then
+            tMenuOfDay = MenuDayList.GetMenu(nMenuOfDay)
             tTrapeza = tMenuOfDay.GetTrapeza(numberTrapeza)
             tTrapeza.ViewRasklad()
         End If
@@ -74,7 +75,7 @@ Public Class clsRasklad
 
         tempCount = GetCountMenuDay()
 
-        If tempCount > 1 Then
+        If tempCount > 0 Then
             For n = 1 To tempCount
                 If colRasklad(n - 1) = nMenu Then
                     colRasklad(n - 1) = 0

@@ -27,10 +27,10 @@ Public Class clsTrapeza
                 indexAfter = colTrapezaList.Count
             End If
 
-            ' A position past the end or negative appends, 0 puts the product first, and otherwise
+            ' A position at or past the end or negative appends, 0 puts the product first, and otherwise
             ' it goes after that position. With 3 products and indexAfter 1, the new one becomes
             ' position 2.
-            If indexAfter > colTrapezaList.Count Or indexAfter < 0 Then
+            If indexAfter >= colTrapezaList.Count Or indexAfter < 0 Then
                 colTrapezaList.Add(Item:=indexProduct)
             ElseIf indexAfter > 0 Then
                 colTrapezaList.Add(Item:=indexProduct, after:=indexAfter)

@@ -236,7 +236,7 @@ Public Class clsWordReport
           total += sourceRow.Weight
         Else
           row.Amount += sourceRow.Amount
-          total += row.Weight
+          total += sourceRow.Weight
         End If
       End If
     Next

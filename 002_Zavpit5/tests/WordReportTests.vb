@@ -18,7 +18,7 @@ Public Class WordReportTests
         CType(root.Find(Of Zavpit.Gangs)(), Zavpit.Gangs).Count = 2
         Zavpit.Gang.GetRow(root.Data, 1).Comment = "Повара"
         With root.Report
-            .tblPrintList.Rows.Add("Гречка", 0.4, "кг", 320.0, "", "1")
+            .tblPrintList.Rows.Add("Гречка", 0.5, "кг", 400.0, "", "1")
             .tblPrintList.Rows.Add("Гречка", 0.4, "кг", 320.0, "", "2")
             .tblPrintList.Rows.Add("Чай", 8.0, "гр", 8.0, "", "2")
             .tblDaysRasklad.Rows.Add(root.Data.tblDays(0).Id, New Date(2026, 7, 1), "Дежурная смена №1. ")
@@ -49,9 +49,9 @@ Public Class WordReportTests
         Assert.Contains("Общий список закупок" & vbLf & "Поход", text)
         Assert.Contains("Поход с " & New Date(2026, 7, 1).ToShortDateString() & " по " & New Date(2026, 7, 2).ToShortDateString() & ".", text)
         Assert.Contains("Количество участников:  4 человек(а).", text)
-        Assert.Contains("| Гречка | 0.8 | кг |  |  |".Replace("0.8", (0.8).ToString()), text)
+        Assert.Contains("| Гречка | 0.9 | кг |  |  |".Replace("0.9", (0.9).ToString()), text)
         Assert.Contains("| Чай | 8 | гр |  |  |", text)
-        Assert.Contains("| ВСЕГО: | 648 | гр |  |  |", text)
+        Assert.Contains("| ВСЕГО: | 728 | гр |  |  |", text)
         Assert.Equal(100, percent)
         Assert.Equal({"Экспорт отчёта успешно завершён."}, messages)
     End Sub

@@ -56,6 +56,7 @@ Public Class OldPlanFileTests
         Assert.Equal("Второй день", MenuDayList.GetMenu(2).nameMenuOfDay)
         Assert.Equal(2, MenuDayList.GetMenu(1).GetTrapeza(2).GetCountProduct())
         Assert.Equal({1, 2, 1}, {Raskladka.GetMenu(0), Raskladka.GetMenu(1), Raskladka.GetMenu(2)})
+        Raskladka.ViewRasklad(0, 1)
     End Sub
 
     <Fact>
@@ -132,6 +133,9 @@ Public Class OldPlanFileTests
         Assert.Equal("День  4", list.GetMenu(4).nameMenuOfDay)
         list.DelMenu(1)
         Assert.Equal("Новое", list.GetMenu(1).nameMenuOfDay)
+        list.AddMenu(4, "Пустое")
+        list.SetMenu(list.GetMenu(4), 4, "Пустое")
+        Assert.Equal(0, list.GetMenu(4).GetVes())
 
         Dim before = intCountDay
         Try
@@ -143,6 +147,11 @@ Public Class OldPlanFileTests
             Next
             schedule.DelMenu(2)
             Assert.Equal({1, 0, 2, 0}, {0, 1, 2, 3}.Select(Function(d) schedule.GetMenu(d)))
+            intCountDay = 1
+            schedule.InitRasklad()
+            schedule.addDay(2, 1)
+            schedule.DelMenu(1)
+            Assert.Equal(1, schedule.GetMenu(0))
         Finally
             intCountDay = before
         End Try

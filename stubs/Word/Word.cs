@@ -30,11 +30,12 @@ namespace Microsoft.Office.Interop.Word
     public enum WdTabLeader { wdTabLeaderSpaces }
     public enum WdOrientation { wdOrientPortrait, wdOrientLandscape }
     public enum WdSpecialPane { wdPaneNone }
-    public enum WdViewType { wdNormalView = 1, wdOutlineView = 2, wdPrintPreview = 4 }
+    public enum WdViewType { wdNormalView = 1, wdOutlineView = 2, wdPrintView = 3 }
     public enum WdSeekView { wdSeekMainDocument, wdSeekCurrentPageHeader = 9, wdSeekCurrentPageFooter = 10 }
     public enum WdDefaultTableBehavior { wdWord9TableBehavior = 1 }
     public enum WdAutoFitBehavior { wdAutoFitContent = 1 }
     public enum WdFieldType { wdFieldPage = 33 }
+    public enum WdBreakType { wdPageBreak = 7 }
 
     public class Application
     {
