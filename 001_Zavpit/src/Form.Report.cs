@@ -33,6 +33,7 @@ namespace Zavpit
         base.Root = value;
         if (value == null) return;
         groupBoxReport.Text = value.ToString();
+        ReportType = null;
         // ReportType is chosen from the exact runtime type of the node, so subclasses of these
         // types match nothing here.
         if (value.GetType() == typeof(Catalog)) ReportType = "Catalog";
@@ -258,7 +259,8 @@ namespace Zavpit
     private void FillFilter()
     {
       // The first item is a plain string, not a Gang. GetGangFilter therefore gives no Gang for
-      // it, and that means "all shifts".
+      // it, and that means "all shifts". The shift chosen before a refill stays chosen.
+      string filter = ComboBoxGangs.Text;
       ComboBoxGangs.Items.Clear();
       ComboBoxGangs.Items.Add("Всё");
       Gangs Gangs = (Gangs)Root.GetRoot().Find<Gangs>();
@@ -269,8 +271,8 @@ namespace Zavpit
           Gang Gang = node as Gang;
           if (Gang != null) ComboBoxGangs.Items.Add(Gang);
         }
-        // Setting Text raises TextChanged, which fills the tables and refreshes the report.
-        ComboBoxGangs.Text = ComboBoxGangs.Items[0].ToString();
+        // Selecting raises TextChanged, which fills the tables and refreshes the report.
+        RecoveryFilter(filter);
       }
       toolStripGang.Visible = true;
     }
@@ -493,6 +495,7 @@ namespace Zavpit
           }
           PrintReport = new Thread(new ThreadStart(Word.PrintRaskladReport));
         }
+        else return;
         PrintReport.Start();
         // The button turns into Stop only while the thread is still running. A thread that has
         // already finished leaves it as Word.

@@ -141,8 +141,8 @@ namespace Zavpit
             int id = 0;
             var rows = Global.GetSelectedRows(grid);
             // The value is the "Id" cell of the first gathered row, cast to int. It is 0 when no
-            // row or cell is selected.
-            if (rows.Length > 0) id = (int)rows[0].Cells["Id"].Value;
+            // row or cell is selected, or the row has no Id yet.
+            if (rows != null && rows.Length > 0 && rows[0].Cells["Id"].Value is int) id = (int)rows[0].Cells["Id"].Value;
             return id;
         }
         #region Цвета размеры
@@ -151,7 +151,7 @@ namespace Zavpit
         {
             // Transparent controls get no texture. The Tag picks the texture, and any other Tag
             // leaves the background unchanged.
-            if (cel.BackColor.ToString() != "Transparent")
+            if (cel.BackColor.Name != "Transparent")
                 if (cel.Tag != null)
                     if (cel.Tag.ToString() != "NoTexture")
                         switch (cel.Tag.ToString())
@@ -217,7 +217,7 @@ namespace Zavpit
 
         public static void SetTotalStyle(System.Windows.Forms.ToolStripItem cel)
         {
-            if (cel.BackColor.ToString() != "Transparent")
+            if (cel.BackColor.Name != "Transparent")
                 if (cel.Tag != null)
                     if (cel.Tag.ToString()!= "NoTexture")
                     switch (cel.Tag.ToString())
@@ -269,7 +269,7 @@ namespace Zavpit
                 // Errors are ignored.
                 DataGridViewSelectedRowCollection rows = grid.SelectedRows;
                 foreach (DataGridViewRow r in rows)
-                    ((System.Data.DataRowView)r.DataBoundItem).Delete();
+                    if (!r.IsNewRow) ((System.Data.DataRowView)r.DataBoundItem).Delete();
             }
             catch (Exception) { }
         }

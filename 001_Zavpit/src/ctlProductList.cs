@@ -622,12 +622,13 @@ namespace Zavpit
         {
             try
             {
-                // One bad row stops the loop for the rest, and the weights are not refreshed in
-                // that case.
+                // A product gone from the catalogue is skipped; any other bad row stops the loop
+                // for the rest, and the weights are not refreshed in that case.
                 foreach(DataGridViewRow row in dataGridViewProducts.Rows)
                 {
                     int productId = (int) row.Cells["ProductId"].Value;
                     DataSetZavpit.tblCatalogRow productRow = Catalog.GetProductRow(Data, productId);
+                    if (productRow == null) continue;
 
                     // Amount is the catalog norm times people: a norm of 0.2 for 25 people shows
                     // 5.
@@ -768,6 +769,8 @@ namespace Zavpit
                     {
                         int productId = (int)row.Cells["ProductId"].Value;
                         DataSetZavpit.tblCatalogRow productRow = Catalog.GetProductRow(Data, productId);
+                        // A product gone from the catalogue leaves its row blank.
+                        if (productRow == null) continue;
 
                         double normWeight = productRow.Norma * PeopleCount;
 

@@ -93,9 +93,8 @@ namespace Zavpit
                         System.Drawing.Color color = Meal.GetColor(Data, mealId);
                         dataGridViewProducts.DefaultCellStyle.BackColor = color;
                     }
-                    // Runs even when val is null; the resulting exception is swallowed, so the
-                    // content grid keeps its previous filter.
-                    tblMealContentBindingSource.Filter = "MealId = " + val.ToString();
+                    // A new row has no Id yet and shows the content of no meal.
+                    tblMealContentBindingSource.Filter = "MealId = " + (val ?? 0);
                 }
                 catch (Exception) { }
 
@@ -306,6 +305,7 @@ namespace Zavpit
                 {
                     e.Cancel = true;
                 }
+                dlg.Dispose();
             }
         }
 

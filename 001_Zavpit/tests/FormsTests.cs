@@ -92,6 +92,9 @@ namespace Zavpit.Tests
                 Assert.Equal(new[] { "Гречка 0.1 кг 100", "Чай 2 гр 2", "Соль 5 кг 0" }, Rows(root.Report.tblPrintCatalog, "Product", "Norma", "Unit", "Weight"));
                 Assert.Contains("Caption: Поход", Shown(form));
                 Assert.Contains("Гречка\t0.1\tкг\t100", Shown(form));
+                // A node of no report of its own takes the report of its parent.
+                form.Root = root.Find<Gangs>();
+                Assert.Equal("Rasklad", form.TypeReport);
 
                 form.Root = root.Find<List>();
                 Assert.Equal(new[] { "Чай 8 8 1", "Гречка 0.4 400 1", "Чай 8 8 1", "Гречка 0.4 400 2" },
@@ -101,6 +104,10 @@ namespace Zavpit.Tests
                 gangs.SelectedIndex = 2;
                 Assert.Contains("GangCaption: Дежурная смена №2", Shown(form));
                 Assert.Contains("GangNumber: 2", Shown(form));
+                // Coming back to the window keeps the chosen shift.
+                typeof(Form).GetMethod("OnActivated", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { EventArgs.Empty });
+                Assert.Contains("GangNumber: 2", Shown(form));
+                gangs.SelectedIndex = 0;
 
                 form.Root = root;
                 Assert.Equal(new[] { "0 2026-06-30 Дежурная смена №1.  0", "1 2026-07-01 Дежурная смена №1.  416", "2 2026-07-02 Дежурная смена №2.  400", "3 2026-07-03 Дежурная смена №1.  0" },
@@ -127,6 +134,9 @@ namespace Zavpit.Tests
                 form.Show();
                 var meals = Control<DataGridView>(form, "dataGridViewMeals");
                 var content = Control<DataGridView>(form, "dataGridViewProducts");
+                meals.ClearSelection();
+                meals.Rows[meals.NewRowIndex].Selected = true;
+                Assert.Equal(0, Global.GetSelectID(meals));
                 meals.ClearSelection();
                 meals.Rows[1].Selected = true;
                 int soup = Meal.GetID(root.Data, "Суп");
