@@ -17,7 +17,7 @@ Public Class clsWordReport
   Private SummaryColor As WdColor = 128
   Private SummarySubColor As Integer = 10996223
   Private MainFontSize As Integer = 12
-  Private Report As New clsCalmeVik
+  Private Report As New clsWord
   Private root As Node
   Public Property Rasklad() As Node
     Get
@@ -278,10 +278,10 @@ Public Class clsWordReport
     ' daily ration. Each meal uses two columns, product and amount.
     Report.InsertTable(maxRow + 4, 6)
     Report.UnionCells(4)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Left, clsCalmeVik.StyleLine.BigLeft, clsCalmeVik.SizeLine.Big)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Top, clsCalmeVik.StyleLine.BigLeft, clsCalmeVik.SizeLine.Big)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Bottom, clsCalmeVik.StyleLine.Dot, clsCalmeVik.SizeLine.Small)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Right, clsCalmeVik.StyleLine.None, clsCalmeVik.SizeLine.Small)
+    Report.DesignSelectionCells(clsWord.Border.Left, clsWord.StyleLine.BigLeft, clsWord.SizeLine.Big)
+    Report.DesignSelectionCells(clsWord.Border.Top, clsWord.StyleLine.BigLeft, clsWord.SizeLine.Big)
+    Report.DesignSelectionCells(clsWord.Border.Bottom, clsWord.StyleLine.Dot, clsWord.SizeLine.Small)
+    Report.DesignSelectionCells(clsWord.Border.Right, clsWord.StyleLine.None, clsWord.SizeLine.Small)
     Report.SetCellsColor(HeadColor)
 
     ' If there is no Day node for this date, the day before and then the day after are tried. If
@@ -320,10 +320,10 @@ Public Class clsWordReport
     Report.MoveRightCell(1)
     Report.UnionCells(2)
 
-    Report.DesignSelectionCells(clsCalmeVik.Border.Right, clsCalmeVik.StyleLine.BigRight, clsCalmeVik.SizeLine.Big)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Top, clsCalmeVik.StyleLine.BigLeft, clsCalmeVik.SizeLine.Big)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Bottom, clsCalmeVik.StyleLine.Dot, clsCalmeVik.SizeLine.Small)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Left, clsCalmeVik.StyleLine.None, clsCalmeVik.SizeLine.Small)
+    Report.DesignSelectionCells(clsWord.Border.Right, clsWord.StyleLine.BigRight, clsWord.SizeLine.Big)
+    Report.DesignSelectionCells(clsWord.Border.Top, clsWord.StyleLine.BigLeft, clsWord.SizeLine.Big)
+    Report.DesignSelectionCells(clsWord.Border.Bottom, clsWord.StyleLine.Dot, clsWord.SizeLine.Small)
+    Report.DesignSelectionCells(clsWord.Border.Left, clsWord.StyleLine.None, clsWord.SizeLine.Small)
     Report.SetCellsColor(HeadColor)
 
     Report.SetAlign("Right")
@@ -335,17 +335,17 @@ Public Class clsWordReport
     Report.MoveLeftCell(5)
     Report.SetFontSize(MainFontSize)
     Report.UnionCells(2)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Left, clsCalmeVik.StyleLine.BigLeft, clsCalmeVik.SizeLine.Big)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Right, clsCalmeVik.StyleLine.BigDouble, clsCalmeVik.SizeLine.Big)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Bottom, clsCalmeVik.StyleLine.Singl, clsCalmeVik.SizeLine.Small)
+    Report.DesignSelectionCells(clsWord.Border.Left, clsWord.StyleLine.BigLeft, clsWord.SizeLine.Big)
+    Report.DesignSelectionCells(clsWord.Border.Right, clsWord.StyleLine.BigDouble, clsWord.SizeLine.Big)
+    Report.DesignSelectionCells(clsWord.Border.Bottom, clsWord.StyleLine.Singl, clsWord.SizeLine.Small)
     Report.Move("right")
     Report.UnionCells(2)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Right, clsCalmeVik.StyleLine.BigDouble, clsCalmeVik.SizeLine.Big)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Bottom, clsCalmeVik.StyleLine.Singl, clsCalmeVik.SizeLine.Small)
+    Report.DesignSelectionCells(clsWord.Border.Right, clsWord.StyleLine.BigDouble, clsWord.SizeLine.Big)
+    Report.DesignSelectionCells(clsWord.Border.Bottom, clsWord.StyleLine.Singl, clsWord.SizeLine.Small)
     Report.Move("right")
     Report.UnionCells(2)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Right, clsCalmeVik.StyleLine.BigRight, clsCalmeVik.SizeLine.Big)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Bottom, clsCalmeVik.StyleLine.Singl, clsCalmeVik.SizeLine.Small)
+    Report.DesignSelectionCells(clsWord.Border.Right, clsWord.StyleLine.BigRight, clsWord.SizeLine.Big)
+    Report.DesignSelectionCells(clsWord.Border.Bottom, clsWord.StyleLine.Singl, clsWord.SizeLine.Small)
     Report.Move("left") : Report.Move("left") : Report.Move("left")
     Report.Bold = True
     Report.SetFontSize(MainFontSize)
@@ -394,34 +394,34 @@ Public Class clsWordReport
 
         Select Case j
           Case 1
-            Report.DesignSelectionCells(clsCalmeVik.Border.Top, clsCalmeVik.StyleLine.Dot, clsCalmeVik.SizeLine.Small)
-            Report.DesignSelectionCells(clsCalmeVik.Border.Left, clsCalmeVik.StyleLine.BigLeft, clsCalmeVik.SizeLine.Big)
-            Report.DesignSelectionCells(clsCalmeVik.Border.Bottom, clsCalmeVik.StyleLine.Dot, clsCalmeVik.SizeLine.Small)
-            Report.DesignSelectionCells(clsCalmeVik.Border.Right, clsCalmeVik.StyleLine.Dot, clsCalmeVik.SizeLine.Small)
+            Report.DesignSelectionCells(clsWord.Border.Top, clsWord.StyleLine.Dot, clsWord.SizeLine.Small)
+            Report.DesignSelectionCells(clsWord.Border.Left, clsWord.StyleLine.BigLeft, clsWord.SizeLine.Big)
+            Report.DesignSelectionCells(clsWord.Border.Bottom, clsWord.StyleLine.Dot, clsWord.SizeLine.Small)
+            Report.DesignSelectionCells(clsWord.Border.Right, clsWord.StyleLine.Dot, clsWord.SizeLine.Small)
             Report.MoveRightCell(1)
-            Report.DesignSelectionCells(clsCalmeVik.Border.Top, clsCalmeVik.StyleLine.Dot, clsCalmeVik.SizeLine.Small)
-            Report.DesignSelectionCells(clsCalmeVik.Border.Right, clsCalmeVik.StyleLine.BigDouble, clsCalmeVik.SizeLine.Big)
-            Report.DesignSelectionCells(clsCalmeVik.Border.Bottom, clsCalmeVik.StyleLine.Dot, clsCalmeVik.SizeLine.Small)
+            Report.DesignSelectionCells(clsWord.Border.Top, clsWord.StyleLine.Dot, clsWord.SizeLine.Small)
+            Report.DesignSelectionCells(clsWord.Border.Right, clsWord.StyleLine.BigDouble, clsWord.SizeLine.Big)
+            Report.DesignSelectionCells(clsWord.Border.Bottom, clsWord.StyleLine.Dot, clsWord.SizeLine.Small)
             Report.MoveLeftCell(1)
 
           Case 2
-            Report.DesignSelectionCells(clsCalmeVik.Border.Top, clsCalmeVik.StyleLine.Dot, clsCalmeVik.SizeLine.Small)
-            Report.DesignSelectionCells(clsCalmeVik.Border.Right, clsCalmeVik.StyleLine.Dot, clsCalmeVik.SizeLine.Small)
-            Report.DesignSelectionCells(clsCalmeVik.Border.Bottom, clsCalmeVik.StyleLine.Dot, clsCalmeVik.SizeLine.Small)
+            Report.DesignSelectionCells(clsWord.Border.Top, clsWord.StyleLine.Dot, clsWord.SizeLine.Small)
+            Report.DesignSelectionCells(clsWord.Border.Right, clsWord.StyleLine.Dot, clsWord.SizeLine.Small)
+            Report.DesignSelectionCells(clsWord.Border.Bottom, clsWord.StyleLine.Dot, clsWord.SizeLine.Small)
             Report.MoveRightCell(1)
-            Report.DesignSelectionCells(clsCalmeVik.Border.Top, clsCalmeVik.StyleLine.Dot, clsCalmeVik.SizeLine.Small)
-            Report.DesignSelectionCells(clsCalmeVik.Border.Right, clsCalmeVik.StyleLine.BigDouble, clsCalmeVik.SizeLine.Big)
-            Report.DesignSelectionCells(clsCalmeVik.Border.Bottom, clsCalmeVik.StyleLine.Dot, clsCalmeVik.SizeLine.Small)
+            Report.DesignSelectionCells(clsWord.Border.Top, clsWord.StyleLine.Dot, clsWord.SizeLine.Small)
+            Report.DesignSelectionCells(clsWord.Border.Right, clsWord.StyleLine.BigDouble, clsWord.SizeLine.Big)
+            Report.DesignSelectionCells(clsWord.Border.Bottom, clsWord.StyleLine.Dot, clsWord.SizeLine.Small)
             Report.MoveLeftCell(1)
 
           Case 3
-            Report.DesignSelectionCells(clsCalmeVik.Border.Top, clsCalmeVik.StyleLine.Dot, clsCalmeVik.SizeLine.Small)
-            Report.DesignSelectionCells(clsCalmeVik.Border.Right, clsCalmeVik.StyleLine.Dot, clsCalmeVik.SizeLine.Small)
-            Report.DesignSelectionCells(clsCalmeVik.Border.Bottom, clsCalmeVik.StyleLine.Dot, clsCalmeVik.SizeLine.Small)
+            Report.DesignSelectionCells(clsWord.Border.Top, clsWord.StyleLine.Dot, clsWord.SizeLine.Small)
+            Report.DesignSelectionCells(clsWord.Border.Right, clsWord.StyleLine.Dot, clsWord.SizeLine.Small)
+            Report.DesignSelectionCells(clsWord.Border.Bottom, clsWord.StyleLine.Dot, clsWord.SizeLine.Small)
             Report.MoveRightCell(1)
-            Report.DesignSelectionCells(clsCalmeVik.Border.Top, clsCalmeVik.StyleLine.Dot, clsCalmeVik.SizeLine.Small)
-            Report.DesignSelectionCells(clsCalmeVik.Border.Right, clsCalmeVik.StyleLine.BigRight, clsCalmeVik.SizeLine.Big)
-            Report.DesignSelectionCells(clsCalmeVik.Border.Bottom, clsCalmeVik.StyleLine.Dot, clsCalmeVik.SizeLine.Small)
+            Report.DesignSelectionCells(clsWord.Border.Top, clsWord.StyleLine.Dot, clsWord.SizeLine.Small)
+            Report.DesignSelectionCells(clsWord.Border.Right, clsWord.StyleLine.BigRight, clsWord.SizeLine.Big)
+            Report.DesignSelectionCells(clsWord.Border.Bottom, clsWord.StyleLine.Dot, clsWord.SizeLine.Small)
             Report.MoveLeftCell(1)
 
         End Select
@@ -457,10 +457,10 @@ Public Class clsWordReport
       End If
     Next
     Report.UnionCells(2)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Left, clsCalmeVik.StyleLine.BigLeft, clsCalmeVik.SizeLine.Big)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Top, clsCalmeVik.StyleLine.BigDouble, clsCalmeVik.SizeLine.Big)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Right, clsCalmeVik.StyleLine.BigDouble, clsCalmeVik.SizeLine.Big)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Bottom, clsCalmeVik.StyleLine.Singl, clsCalmeVik.SizeLine.Small)
+    Report.DesignSelectionCells(clsWord.Border.Left, clsWord.StyleLine.BigLeft, clsWord.SizeLine.Big)
+    Report.DesignSelectionCells(clsWord.Border.Top, clsWord.StyleLine.BigDouble, clsWord.SizeLine.Big)
+    Report.DesignSelectionCells(clsWord.Border.Right, clsWord.StyleLine.BigDouble, clsWord.SizeLine.Big)
+    Report.DesignSelectionCells(clsWord.Border.Bottom, clsWord.StyleLine.Singl, clsWord.SizeLine.Small)
     Report.SetFontSize(MainFontSize - 2)
     ' Weight per person is rounded to whole grams, e.g. a 4500 g dinner for 6 people gives 750 g.
     ' Dividing by zero people gives Infinity or NaN, not an exception.
@@ -469,27 +469,27 @@ Public Class clsWordReport
     Report.SetCellsColor(SummarySubColor)
     Report.MoveRightCell(1)
     Report.UnionCells(2)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Top, clsCalmeVik.StyleLine.BigDouble, clsCalmeVik.SizeLine.Big)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Right, clsCalmeVik.StyleLine.BigDouble, clsCalmeVik.SizeLine.Big)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Bottom, clsCalmeVik.StyleLine.Singl, clsCalmeVik.SizeLine.Small)
+    Report.DesignSelectionCells(clsWord.Border.Top, clsWord.StyleLine.BigDouble, clsWord.SizeLine.Big)
+    Report.DesignSelectionCells(clsWord.Border.Right, clsWord.StyleLine.BigDouble, clsWord.SizeLine.Big)
+    Report.DesignSelectionCells(clsWord.Border.Bottom, clsWord.StyleLine.Singl, clsWord.SizeLine.Small)
     Report.SetFontSize(MainFontSize - 2)
     Report.InsertText("Удельный вес ужина  " & Math.Round(GetVes(rs, "Date = '" & day.ToShortDateString & "' AND Meal = 'supper'") / intCountPeople, 0) & " гр")
     Report.SetAlign("Right")
     Report.SetCellsColor(SummarySubColor)
     Report.MoveRightCell(1)
     Report.UnionCells(2)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Top, clsCalmeVik.StyleLine.BigDouble, clsCalmeVik.SizeLine.Big)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Right, clsCalmeVik.StyleLine.BigRight, clsCalmeVik.SizeLine.Big)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Bottom, clsCalmeVik.StyleLine.Singl, clsCalmeVik.SizeLine.Small)
+    Report.DesignSelectionCells(clsWord.Border.Top, clsWord.StyleLine.BigDouble, clsWord.SizeLine.Big)
+    Report.DesignSelectionCells(clsWord.Border.Right, clsWord.StyleLine.BigRight, clsWord.SizeLine.Big)
+    Report.DesignSelectionCells(clsWord.Border.Bottom, clsWord.StyleLine.Singl, clsWord.SizeLine.Small)
     Report.SetFontSize(MainFontSize - 2)
     Report.InsertText("Удельный вес завтрака  " & Math.Round(GetVes(rs, "Date = '" & day.AddDays(1).ToShortDateString & "' AND Meal = 'breakfast'") / intCountPeople, 0) & " гр")
     Report.SetAlign("Right")
     Report.SetCellsColor(SummarySubColor)
     Report.MoveRightCell(1)
     Report.UnionCells(6)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Left, clsCalmeVik.StyleLine.BigLeft, clsCalmeVik.SizeLine.Big)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Right, clsCalmeVik.StyleLine.BigRight, clsCalmeVik.SizeLine.Big)
-    Report.DesignSelectionCells(clsCalmeVik.Border.Bottom, clsCalmeVik.StyleLine.BigRight, clsCalmeVik.SizeLine.Big)
+    Report.DesignSelectionCells(clsWord.Border.Left, clsWord.StyleLine.BigLeft, clsWord.SizeLine.Big)
+    Report.DesignSelectionCells(clsWord.Border.Right, clsWord.StyleLine.BigRight, clsWord.SizeLine.Big)
+    Report.DesignSelectionCells(clsWord.Border.Bottom, clsWord.StyleLine.BigRight, clsWord.SizeLine.Big)
 
     Report.Bold = True
     Report.SetFontSize(MainFontSize - 2)

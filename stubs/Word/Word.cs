@@ -1,5 +1,5 @@
 // Stand-in for Microsoft Word's interop assembly (Word is a host program that can't run here).
-// It holds only the members that Zavpit5's clsCalmeVik calls. It keeps the document's text as the
+// It holds only the members that Zavpit5's clsWord calls. It keeps the document's text as the
 // code types it: the header, the footer, the paragraphs and each table as rows of cells that the
 // selection moves through and merges. After each change it writes that text to the file named by
 // the environment variable ZAVPIT_WORD_OUTPUT (by default zavpit-word.txt in the temp folder).
@@ -14,7 +14,7 @@ namespace Microsoft.Office.Interop.Word
 {
     public enum WdUnits { wdCharacter = 1, wdLine = 5, wdCell = 12 }
     public enum WdMovementType { wdMove = 0, wdExtend = 1 }
-    /// <summary>The codes that clsCalmeVik.Border uses.</summary>
+    /// <summary>The codes that clsWord.Border uses.</summary>
     public enum WdBorderType
     {
         wdBorderTop = -1, wdBorderLeft = -2, wdBorderBottom = -3, wdBorderRight = -4,

@@ -1,6 +1,6 @@
 Option Strict Off
 Option Explicit On
-Public Class clsCalmeVik
+Public Class clsWord
     Dim objWord As Microsoft.Office.Interop.Word.Application
     Dim objDocument As Microsoft.Office.Interop.Word.Document
     Dim strOrientation As String
