@@ -175,13 +175,13 @@ namespace Zavpit
           {
             //поиск внешнего ужина первого дня за пределами интервала. Выгрузить дежурство
             int idDay = dayRow.Id;
-            Day SLUGA = ((Days)Root.Find<Days>()).GetDay(idDay);
+            Day day = ((Days)Root.Find<Days>()).GetDay(idDay);
             // A supper on the first day belongs to the evening before the plan starts. It gets its
             // own row with id 0 and the previous date, which keeps that supper's shift on the
             // list.
-            if ((SLUGA.DayOrder == 1) && Ration.Exist(SLUGA, Repast.Ужин))
+            if ((day.DayOrder == 1) && Ration.Exist(day, Repast.Ужин))
             {
-              int Num = SLUGA.GetGangNumber(Repast.Ужин);
+              int Num = day.GetGangNumber(Repast.Ужин);
               Gang Gang = (Gang)(((Gangs)Root.GetRoot().Find<Gangs>()).GetGang(Num));
               Gang GangFilter = GetGangFilter() as Gang;
               if ((GangFilter == null) || (Gang.ToString() == GangFilter.ToString()))
@@ -190,18 +190,18 @@ namespace Zavpit
                 // When one shift is selected its name would repeat on every row, so it is left
                 // out.
                 if (GangFilter != null) GangName = "";
-                tableDay.Rows.Add(0, SLUGA.DayDate.AddDays(-1), GangName);
+                tableDay.Rows.Add(0, day.DayDate.AddDays(-1), GangName);
               }
             }
             // A day is listed under the shift that cooks its breakfast.
-            int GangNum = SLUGA.GetGangNumber(Repast.Завтрак);
+            int GangNum = day.GetGangNumber(Repast.Завтрак);
             Gang Gng = (Gang)(((Gangs)Root.GetRoot().Find<Gangs>()).GetGang(GangNum));
             Gang GngFilter = GetGangFilter() as Gang;
             if ((GngFilter == null) || (Gng.ToString() == GngFilter.ToString()))
             {
               string GName = Gng.ToString() + ". ";
               if (GngFilter != null) GName = "";
-              tableDay.Rows.Add(dayRow.Id, SLUGA.DayDate, GName, SLUGA.Comment);
+              tableDay.Rows.Add(dayRow.Id, day.DayDate, GName, day.Comment);
             }
           }
           //Выгрузить состав
@@ -336,11 +336,11 @@ namespace Zavpit
     /// <summary>
     /// Falls back to "Всё" when no item has the saved text.
     /// </summary>
-    void RecoveryFilter(string FilterSate)
+    void RecoveryFilter(string filterState)
     {
       object item = "Всё";
       foreach (object i in ComboBoxGangs.Items)
-        if (i.ToString() == FilterSate) item = i;
+        if (i.ToString() == filterState) item = i;
       ComboBoxGangs.SelectedItem = item;
     }
     /// <summary>
@@ -541,8 +541,8 @@ namespace Zavpit
       else
       {
         ((frmZavpit)ParentForm).PrintMessage(message);
-        // Every message, including the starting one, sets the button back to Word. Line 434 then
-        // switches it to Stop.
+        // Every message, including the starting one, sets the button back to Word.
+        // toolStripButtonExportToWord_Click then switches it to Stop.
         SetWordButton("&Word");
       }
     }

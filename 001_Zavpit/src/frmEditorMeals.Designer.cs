@@ -168,7 +168,7 @@ namespace Zavpit
 			this.dataGridViewMeals.TabIndex = 4;
 			this.dataGridViewMeals.UserDeletingRow += new System.Windows.Forms.DataGridViewRowCancelEventHandler(this.dataGridViewMeals_UserDeletingRow);
 			this.dataGridViewMeals.RowValidating += new System.Windows.Forms.DataGridViewCellCancelEventHandler(this.dataGridViewMeals_RowValidating);
-			this.dataGridViewMeals.DoubleClick += new System.EventHandler(this.dataGridView1_DoubleClick);
+			this.dataGridViewMeals.DoubleClick += new System.EventHandler(this.dataGridViewMeals_DoubleClick);
 			this.dataGridViewMeals.RowValidated += new System.Windows.Forms.DataGridViewCellEventHandler(this.dataGridViewMeals_RowValidated);
 			this.dataGridViewMeals.DataError += new System.Windows.Forms.DataGridViewDataErrorEventHandler(this.dataGridViewMeals_DataError);
 			this.dataGridViewMeals.DataBindingComplete += new System.Windows.Forms.DataGridViewBindingCompleteEventHandler(this.dataGridViewMeals_DataBindingComplete);
@@ -324,9 +324,9 @@ namespace Zavpit
 			this.dataGridViewProducts.Size = new System.Drawing.Size(327, 466);
 			this.dataGridViewProducts.TabIndex = 1;
 			this.dataGridViewProducts.UserDeletedRow += new System.Windows.Forms.DataGridViewRowEventHandler(this.dataGridViewProducts_UserDeletedRow);
-			this.dataGridViewProducts.DragEnter += new System.Windows.Forms.DragEventHandler(this.dataGridView1_DragEnter);
+			this.dataGridViewProducts.DragEnter += new System.Windows.Forms.DragEventHandler(this.dataGridViewProducts_DragEnter);
 			this.dataGridViewProducts.Resize += new System.EventHandler(this.dataGridViewProducts_Resize);
-			this.dataGridViewProducts.DragDrop += new System.Windows.Forms.DragEventHandler(this.dataGridView1_DragDrop);
+			this.dataGridViewProducts.DragDrop += new System.Windows.Forms.DragEventHandler(this.dataGridViewProducts_DragDrop);
 			// 
 			// idDataGridViewTextBoxColumn1
 			// 

@@ -46,7 +46,7 @@ namespace Zavpit
 			}
 		}
 
-		private void dataGridView1_DoubleClick(object sender, EventArgs e)
+		private void dataGridViewMeals_DoubleClick(object sender, EventArgs e)
 		{
 			try
 			{
@@ -134,12 +134,12 @@ namespace Zavpit
             Global.ResizeColumns(dataGridViewProducts, "Product");
         }
 
-        private void dataGridView1_DragEnter(object sender, DragEventArgs e)
+        private void dataGridViewProducts_DragEnter(object sender, DragEventArgs e)
         {
             e.Effect = DragDropEffects.Link;
         }
 
-        private void dataGridView1_DragDrop(object sender, DragEventArgs e)
+        private void dataGridViewProducts_DragDrop(object sender, DragEventArgs e)
         {
             try
             {
@@ -311,19 +311,19 @@ namespace Zavpit
 
         private void DeleteToolStripMenuItem_Click(object sender, EventArgs e)
         {
-            var rit1 = Global.GetSelectedRows(dataGridViewMeals);
-            if (rit1 == null) return;
-            foreach (var rx in rit1)
+            var rows = Global.GetSelectedRows(dataGridViewMeals);
+            if (rows == null) return;
+            foreach (var row in rows)
             {
-                var tt = new DataGridViewRowCancelEventArgs(rx);
+                var args = new DataGridViewRowCancelEventArgs(row);
 
                 // Reuses the user-delete handler so that menu deletion asks the same question as
                 // deleting with the keyboard.
-                dataGridViewMeals_UserDeletingRow(dataGridViewMeals, tt);
-                if (!tt.Cancel)
+                dataGridViewMeals_UserDeletingRow(dataGridViewMeals, args);
+                if (!args.Cancel)
                 {
                     // The row is deleted from the data it shows (Mono's grid would drop only its own row).
-                    ((DataRowView)rx.DataBoundItem).Delete();
+                    ((DataRowView)row.DataBoundItem).Delete();
                 }
             }
         }

@@ -1,5 +1,5 @@
 Public Class ZavpitVB
-    Function b()
+    Function NewRasklad()
         Raskladka = New clsRasklad
     End Function
 

@@ -89,7 +89,7 @@ Public Class clsProduct
     ''' <summary>
     ''' Sets the ratio to 1 directly, bypassing the property check.
     ''' </summary>
-    Sub a()
+    Sub ResetRatio()
     kProduct = 1
 End Sub
 

@@ -219,11 +219,11 @@ Public Class clsWordReport
     ' The list is cleared first so that repeated calls do not add the amounts again.
     reportTables.tblPrintList.Rows.Clear()
 
-    Dim SourceName As dbZavpitReports.DataSetZavpitReports.tblPrintListDataTable = root.Report.tblPrintList
+    Dim sourceTable As dbZavpitReports.DataSetZavpitReports.tblPrintListDataTable = root.Report.tblPrintList
     Dim total As Integer = 0
 
-    For i As Integer = 0 To SourceName.Rows.Count - 1
-      Dim sourceRow As dbZavpitReports.DataSetZavpitReports.tblPrintListRow = SourceName.Rows(i)
+    For i As Integer = 0 To sourceTable.Rows.Count - 1
+      Dim sourceRow As dbZavpitReports.DataSetZavpitReports.tblPrintListRow = sourceTable.Rows(i)
       ' And binds tighter than Or, so this reads (Smen > 0 And Gang = Smen) Or Smen = 0. Smen = 0
       ' takes every gang, a positive Smen takes only that gang, and a negative Smen takes nothing.
       If Smen > 0 And sourceRow.Gang = Smen.ToString Or Smen = 0 Then
