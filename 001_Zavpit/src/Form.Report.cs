@@ -182,7 +182,7 @@ namespace Zavpit
             if ((day.DayOrder == 1) && Ration.Exist(day, Repast.Ужин))
             {
               int Num = day.GetGangNumber(Repast.Ужин);
-              Gang Gang = (Gang)(((Gangs)Root.GetRoot().Find<Gangs>()).GetGang(Num));
+              Gang Gang = ((Gangs)Root.GetRoot().Find<Gangs>()).GetGang(Num);
               Gang GangFilter = GetGangFilter() as Gang;
               if ((GangFilter == null) || (Gang.ToString() == GangFilter.ToString()))
               {
@@ -195,7 +195,7 @@ namespace Zavpit
             }
             // A day is listed under the shift that cooks its breakfast.
             int GangNum = day.GetGangNumber(Repast.Завтрак);
-            Gang Gng = (Gang)(((Gangs)Root.GetRoot().Find<Gangs>()).GetGang(GangNum));
+            Gang Gng = ((Gangs)Root.GetRoot().Find<Gangs>()).GetGang(GangNum);
             Gang GngFilter = GetGangFilter() as Gang;
             if ((GngFilter == null) || (Gng.ToString() == GngFilter.ToString()))
             {
@@ -405,7 +405,7 @@ namespace Zavpit
       }
       // This runs after ReportEmbeddedResource is set, so the parameters go to the newly chosen
       // report.
-      Report.LocalReport.SetParameters((IEnumerable<ReportParameter>)parameters.ToArray());
+      Report.LocalReport.SetParameters(parameters.ToArray());
     }
     private void frmReport_Activated(object sender, EventArgs e)
     {
@@ -472,7 +472,7 @@ namespace Zavpit
           else
           {
             Word.Smen = GangFilter.Number;
-            string GangName = ((Node)GangFilter).Name.Trim();
+            string GangName = GangFilter.Name.Trim();
             if (GangName != "") GangName = "(" + GangName + ")";
             Word.PrintTitule("Список закупок продуктов дежурной смены №" + Word.Smen.ToString() + " " + GangName);
           }
@@ -489,7 +489,7 @@ namespace Zavpit
           else
           {
             Word.Smen = GangFilter.Number;
-            string GangName = ((Node)GangFilter).Name.Trim();
+            string GangName = GangFilter.Name.Trim();
             if (GangName != "") GangName = "(" + GangName + ")";
             Word.PrintTitule("Раскладка дежурной смены №" + Word.Smen.ToString() + " " + GangName);
           }

@@ -68,15 +68,14 @@ namespace Zavpit
                     int i = 0;
                     foreach (var item in l)
                     {
-                        rs[i] = grid.Rows[(int)item];
+                        rs[i] = grid.Rows[item];
                         i++;
                     }
                 }
                 return rs;
             }
-            catch (Exception er)
+            catch (Exception)
             {
-                string s = er.Message;
                 // Any failure returns null instead of an array.
                 return null;
             }
@@ -99,7 +98,7 @@ namespace Zavpit
                     int i = 0;
                     foreach (var item in l)
                     {
-                        rs[i] = grid.Rows[(int)item];
+                        rs[i] = grid.Rows[item];
                         i++;
                     }
                 }

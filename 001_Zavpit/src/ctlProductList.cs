@@ -703,7 +703,7 @@ namespace Zavpit
                         // "Id".
                         int ProductId = (int)dataGridViewRow.Cells["Id"].Value;
 
-                        ((DataTable)Data.tblRation).Rows.Add(new object[] { null, DayID, Meal, ProductId, null });
+                        Data.tblRation.Rows.Add(new object[] { null, DayID, Meal, ProductId, null });
                     }
                 }
 
@@ -711,21 +711,21 @@ namespace Zavpit
                 {
                     int ProductId = Catalog.GetProductRow(product.Data, product.Name).Id;
 
-                    ((DataTable)Data.tblRation).Rows.Add(new object[] { null, DayID, Meal, ProductId, null });
+                    Data.tblRation.Rows.Add(new object[] { null, DayID, Meal, ProductId, null });
                 }
 
                 if (meal != null)
                 {
                     int mealId = Zavpit.Meal.GetID(meal.Data, meal.Name);
 
-                    ((DataTable)Data.tblRation).Rows.Add(new object[] { null, DayID, Meal, null, mealId });
+                    Data.tblRation.Rows.Add(new object[] { null, DayID, Meal, null, mealId });
                 }
                 if (ration != null)
                 {
                     DataSetZavpit.tblRationRow[] rows = ration.GetRows();
                     foreach (DataSetZavpit.tblRationRow row in rows)
                     {
-                        ((DataTable)Data.tblRation).Rows.Add(new object[] { null, DayID, Meal, row.ProductId, row.MealId });
+                        Data.tblRation.Rows.Add(new object[] { null, DayID, Meal, row.ProductId, row.MealId });
                     }
                 }
                 if (day != null)
@@ -737,7 +737,7 @@ namespace Zavpit
                         // and a failing row is reported while the rest are still added.
                         try
                         {
-                            ((DataTable)Data.tblRation).Rows.Add(new object[] { null, DayID, row.Meal, row.ProductId, row.MealId });
+                            Data.tblRation.Rows.Add(new object[] { null, DayID, row.Meal, row.ProductId, row.MealId });
                         }
                         catch (Exception ex)
                         {
@@ -883,11 +883,11 @@ namespace Zavpit
                         // Only the first matching ration row of that dish, day and meal is
                         // removed; the break also avoids changing the collection while it is being
                         // iterated.
-                        foreach(DataSetZavpit.tblRationRow row in ((DataTable)Data.tblRation).Rows)
+                        foreach(DataSetZavpit.tblRationRow row in Data.tblRation.Rows)
                         {
                             if(row.MealId==mealId&&row.DayId==DayID&&row.Meal==Meal)
                             {
-                                ((DataTable)Data.tblRation).Rows.Remove(row);
+                                Data.tblRation.Rows.Remove(row);
                                 break;
                             }
                         }
@@ -898,12 +898,12 @@ namespace Zavpit
                 // A single product is removed only if its ration row still points to the same
                 // product and no dish, so a stale grid row cannot delete another entry.
                 int rationId = (int)dataRow.Cells["RationID"].Value;
-                DataSetZavpit.tblRationRow rationRow = ((DataTable)Data.tblRation).Rows.Find(rationId) as DataSetZavpit.tblRationRow;
+                DataSetZavpit.tblRationRow rationRow = Data.tblRation.Rows.Find(rationId) as DataSetZavpit.tblRationRow;
                 if (rationRow != null)
                 {
                     if (rationRow.ProductId == productId && rationRow.MealId == mealId)
                     {
-                        ((DataTable)Data.tblRation).Rows.Remove(rationRow);
+                        Data.tblRation.Rows.Remove(rationRow);
                     }
                 }
             }

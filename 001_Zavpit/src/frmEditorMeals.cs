@@ -160,13 +160,13 @@ namespace Zavpit
                         // Dragged catalogue rows must carry an "Id" cell holding an int; any other
                         // type makes the cast throw and stops the whole drop.
                         _id = (int)row.Cells["Id"].Value;
-                            ((DataTable)Data.tblMealContent).Rows.Add(new object[] { null, currentMealId, _id});
+                            Data.tblMealContent.Rows.Add(new object[] { null, currentMealId, _id});
                     }
                 }
                 if (product != null)
                 {
                     int productID = Zavpit.Catalog.GetProductRow(product.Data, product.Name).Id;
-                    ((DataTable)Data.tblMealContent).Rows.Add(new object[] { null, currentMealId, productID });
+                    Data.tblMealContent.Rows.Add(new object[] { null, currentMealId, productID });
                 }
                 if (meal != null)
                 {
@@ -175,13 +175,13 @@ namespace Zavpit
                     {
                         if (node.GetType() == typeof(Product))
                         {
-                            productID = Zavpit.Catalog.GetProductRow((System.Data.DataSet)Data, node.Name).Id;
+                            productID = Zavpit.Catalog.GetProductRow(Data, node.Name).Id;
                             // Duplicate products from a dropped meal are skipped one by one;
                             // duplicates from the other sources throw and abort the rest of the
                             // drop.
                             try
                             {
-                                ((DataTable)Data.tblMealContent).Rows.Add(new object[] { null, currentMealId, productID });
+                                Data.tblMealContent.Rows.Add(new object[] { null, currentMealId, productID });
                             }
                             catch (System.Data.ConstraintException) { }
                         }
@@ -196,14 +196,14 @@ namespace Zavpit
                         // is unused. A menu reference is expanded into its products.
                         if (rationRow.ProductId != 0)
                         {
-                            ((DataTable)Data.tblMealContent).Rows.Add(new object[] { null, currentMealId, rationRow.ProductId});
+                            Data.tblMealContent.Rows.Add(new object[] { null, currentMealId, rationRow.ProductId});
                         }
                         else if(rationRow.MealId != 0)
                         {
                             DataSetZavpit.tblCatalogRow[] products = Meal.GetProductListRows(Data, rationRow.MealId);
                             foreach (DataSetZavpit.tblCatalogRow pr in products)
                             {
-                                ((DataTable)Data.tblMealContent).Rows.Add(new object[] { null, currentMealId, pr.Id });
+                                Data.tblMealContent.Rows.Add(new object[] { null, currentMealId, pr.Id });
                             }
                         }
                     }
@@ -245,7 +245,7 @@ namespace Zavpit
                         byte[] color = rw.Color;
                         // Expects at least three bytes; a shorter array throws and stops colouring
                         // the remaining rows.
-                        row.DefaultCellStyle.BackColor = System.Drawing.Color.FromArgb((int)color[0], (int)color[1], (int)color[2]);
+                        row.DefaultCellStyle.BackColor = System.Drawing.Color.FromArgb(color[0], color[1], color[2]);
                     }
                 }
                 // Re-applies the selected meal's colour and content filter after every rebind.

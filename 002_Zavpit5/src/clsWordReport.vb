@@ -186,7 +186,7 @@ Public Class clsWordReport
       Report.SetCellsColor(SummaryColor)
       Report.InsertText("ВСЕГО:")
       Report.Move("right")
-      Report.SetFontSize(12)
+      Report.SetFontSize(MainFontSize)
       Report.Bold = True
       Report.SetCellsColor(SummaryColor)
       Report.SetAlign("Right")
