@@ -8,9 +8,7 @@ Public Class ZavpitVB
         'входной параметр - имя файла рассадки
         'инициализируем временные объекты
         Dim v As Object     'строка из файла
-        Dim MenuOfDay As New clsMenuOfDay
         Dim intFile As Integer
-        Dim Trapeza As New clsTrapeza
 
         ' An empty file name loads nothing and leaves every global unchanged.
         If strFileRasklad <> "" Then

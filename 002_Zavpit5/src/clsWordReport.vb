@@ -251,8 +251,6 @@ Public Class clsWordReport
     Dim i As Integer, count As Long
     Dim strFilter As String, strComm As String, strSutki As String
 
-    Dim DayL As New clsMenuOfDay
-
     Dim maxRow As Long = 0 'Максимальное кол-во строк в продуктах за весь день
     Dim row As DataRowView = Nothing
     Dim meal As String
