@@ -9,7 +9,7 @@ packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //'
 runner="$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 results=$(mktemp -d)
 status=0
-for tests in 001_Zavpit/tests/bin/Debug/net48/Zavpit.Tests.dll 002_Zavpit5/tests/bin/Debug/net48/Zavpit5.Tests.dll; do
+for tests in Zavpit/tests/bin/Debug/net48/Zavpit.Tests.dll Zavpit5/tests/bin/Debug/net48/Zavpit5.Tests.dll; do
   timeout 600 mono "$runner" "$tests" -noshadow -xml "$results/$(basename "$tests").xml" || status=1
 done
 cat "$results"/*.xml | grep -o '<assembly [^>]*>' | awk '
