@@ -344,7 +344,7 @@ ErrorZoom:
                 objDocument.ActiveWindow.Selection.MoveDown(Microsoft.Office.Interop.Word.WdUnits.wdLine, 1)
         End Select
     End Sub
-    Sub InsertCopyRigth()
+    Sub InsertCopyRight()
         'Вставка символа копирайта
 
         On Error GoTo ErrorCopyRight

@@ -74,7 +74,7 @@ Public Class clsWordReport
     Report.Bold = True
     Report.Italic = True
     Report.InsertText("Product of Sample Studio")
-    Report.InsertCopyRigth()
+    Report.InsertCopyRight()
     Report.Enter()
     Report.SetFontSize(MainFontSize - 2)
     Report.Bold = False
